@@ -1,0 +1,7 @@
+Public Class DALDetInventarioMobil
+    Private ReadOnly db As New Conection
+
+    Public Sub Save(det As DetInventarioMobil)
+        db.Save("tbldetinventariomobil", det, "IdDetalle")
+    End Sub
+End Class

@@ -1,0 +1,11 @@
+Public Class DALInventarioMobil
+    Private ReadOnly db As New Conection
+
+    Public Sub Save(inventario As InventarioMobil)
+        db.Save("tblinventariomobil", inventario, "IdInventario")
+    End Sub
+
+    Public Function FindMaxId() As Long
+        Return db.MaxId("tblinventariomobil", "IdInventario")
+    End Function
+End Class

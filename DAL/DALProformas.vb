@@ -1,0 +1,11 @@
+Public Class DALProformas
+    Private ReadOnly db As New Conection
+
+    Public Sub Save(proforma As Proformas)
+        db.Save("tblproformas", proforma, "IdProforma")
+    End Sub
+
+    Public Function FindMaxId() As Long
+        Return db.MaxId("tblproformas", "IdProforma")
+    End Function
+End Class

@@ -1,0 +1,4 @@
+Public Class GrupoLocal
+    Public Property IdGrupo As Integer
+    Public Property Descripcion As String
+End Class

@@ -1,0 +1,4 @@
+Public Class MsGrupos
+    Public Property IdGrupo As String
+    Public Property Descripcion As String
+End Class

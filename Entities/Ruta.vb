@@ -1,0 +1,4 @@
+Public Class Ruta
+    Public Property IdRuta As Integer
+    Public Property Descripcion As String
+End Class

@@ -1,0 +1,4 @@
+Public Class TipoNegocio
+    Public Property IdTipoNegocio As Integer
+    Public Property Descripcion As String
+End Class

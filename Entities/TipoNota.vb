@@ -1,0 +1,4 @@
+Public Class TipoNota
+    Public Property IdTipoNota As Integer
+    Public Property Descripcion As String
+End Class

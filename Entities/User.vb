@@ -1,0 +1,4 @@
+Public Class User
+    Public Property IdUsuario As String
+    Public Property Nombre As String
+End Class

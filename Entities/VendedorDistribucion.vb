@@ -1,0 +1,4 @@
+Public Class VendedorDistribucion
+    Inherits Vendedor
+    Public Property Imei As String
+End Class
