@@ -102,7 +102,7 @@ Public Class PedidoMovilController
                     strFiltro &= " and c.IdZona= " & visita.IdZona & "  "
                 End If
                 If visita.IdDia > 0 Then
-                    strFiltro &= "  and c.IdCliente in (select IdCliente from tblclientediames where IdRegistro =" & (Weekday(Nothing) - 1) & " ) "
+                    strFiltro &= "  and c.IdCliente in (select IdCliente from tblclientediames where IdRegistro =" & (Weekday(Now) - 1) & " ) "
                 End If
 
             End If
