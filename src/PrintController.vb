@@ -164,7 +164,7 @@ Public Class PrintController
                     Dim response = Request.CreateResponse(Of String)(HttpStatusCode.Created, 1)
                     ' Set the Location response header to the newly created item.
                     response.Headers.Location = New Uri(Url.Link("DefaultApi",
-                    New With {.id = 1}))
+                    New With {.controller = "print", .id = 1}))
                     Return response
                 Catch ex As Exception
 
