@@ -149,7 +149,7 @@ Public Class PedidoMovilController
 
             For Each cusId As String In colIdCus
                 objPedido = daoPedido.ListUltPedidosByCliente(cusId, 1)
-                If objPedido IsNot Nothing Then
+                If objPedido.IdCliente IsNot Nothing Then
                     collPedido.Add(objPedido)
                 End If
             Next

@@ -67,8 +67,8 @@ Public Class PedidoMovilTests
 
     <Fact>
     Public Sub GivesTheLastOrderOfACustomer()
-        db.Execute("insert into tblclientesdistribucion (IdCliente) values ('C1'),('C2')")
-        Order("C1", 1, 10) : Order("C1", 1, 20) : Order("C1", 2, 30) : Order("C2", 1, 40)
+        db.Execute("insert into tblclientesdistribucion (IdCliente) values ('C1'),('C2'),('C3')")
+        Order("C1", 1, 10) : Order("C1", 1, 20) : Order("C1", 2, 30) : Order("C2", 1, 40) : Order("C3", 2, 50)
         Dim list = GetOk("api/pedidomovil/listultpedido/")
         Assert.Equal({2L, 4}, list.Select(Function(p) CLng(p("IdPedido"))).OrderBy(Function(i) i))
         Assert.Single(list(0)("collectionDetPedidosMobil"))
