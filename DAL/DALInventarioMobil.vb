@@ -4,8 +4,4 @@ Public Class DALInventarioMobil
     Public Sub Save(inventario As InventarioMobil)
         db.Save("tblinventariomobil", inventario, "IdInventario")
     End Sub
-
-    Public Function FindMaxId() As Long
-        Return db.MaxId("tblinventariomobil", "IdInventario")
-    End Function
 End Class

@@ -5,10 +5,6 @@ Public Class DALOrderMobile
         db.Save("tblordermobile", order, "IdPedido")
     End Sub
 
-    Public Function FindMaxId() As Long
-        Return db.MaxId("tblordermobile", "IdPedido")
-    End Function
-
     Public Function SearchById(id As Long) As OrderMobile
         Return db.Find(Of OrderMobile)("select * from tblordermobile where IdPedido=@p0", id)
     End Function

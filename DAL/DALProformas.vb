@@ -4,8 +4,4 @@ Public Class DALProformas
     Public Sub Save(proforma As Proformas)
         db.Save("tblproformas", proforma, "IdProforma")
     End Sub
-
-    Public Function FindMaxId() As Long
-        Return db.MaxId("tblproformas", "IdProforma")
-    End Function
 End Class

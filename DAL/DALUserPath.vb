@@ -4,8 +4,4 @@ Public Class DALUserPath
     Public Sub Save(path As UserPath)
         db.Save("tbluserpath", path, "IdRegistro")
     End Sub
-
-    Public Function FindMaxId() As Long
-        Return db.MaxId("tbluserpath", "IdRegistro")
-    End Function
 End Class

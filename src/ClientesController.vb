@@ -239,6 +239,8 @@ Public Class ClientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With
             {
@@ -278,6 +280,8 @@ Public Class ClientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With
             {
@@ -328,6 +332,8 @@ Public Class ClientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With
             {
@@ -361,6 +367,8 @@ Public Class ClientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With
             {

@@ -16,6 +16,7 @@ Public Class CobrosPendientesController
                 Dim id As Long = 0
                 Try
                     dao.Save(dto)
+                    id = dto.idCobro
                     Dim response As HttpResponseMessage = Request.CreateResponse(Of String)(HttpStatusCode.Created, id)
                     response.Headers.Location = New Uri(Url.Link("DefaultApi", New With {.id = id}))
                     Return response
@@ -31,6 +32,8 @@ Public Class CobrosPendientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
         End Try

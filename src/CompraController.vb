@@ -33,21 +33,22 @@ Public Class CompraController
 
                     objCompra.IdEmpresa = entityCompany.IdEmpresa
 
-                    _Compra.Insert(objCompra)
-                    ' The detail lines take whatever IdCompra holds after Insert, so the header
-                    ' has to be inserted before its lines.
-                    id = objCompra.IdCompra
+                    Using scope As New Transactions.TransactionScope()
+                        _Compra.Insert(objCompra)
+                        ' The detail lines take whatever IdCompra holds after Insert, so the header
+                        ' has to be inserted before its lines.
+                        id = objCompra.IdCompra
 
-                    ' Guardo el detalle
-                    For Each obj As DetailCompras In objCompra.lstCompraDetail
-                        obj.IdCompra = id
-                        obj.IdEmpresa = entityCompany.IdEmpresa
-                        obj.IdSucursal = objCompra.IdUsuario ' codigo de Vendedor
-                        objCompra.IdAlmacen = objCompra.IdAlmacen
-                        ' Header and lines are stored by separate Insert calls, and this method
-                        ' opens no transaction around them.
-                        _CompraDetalle.Insert(obj)
-                    Next
+                        ' Guardo el detalle
+                        For Each obj As DetailCompras In objCompra.lstCompraDetail
+                            obj.IdCompra = id
+                            obj.IdEmpresa = entityCompany.IdEmpresa
+                            obj.IdSucursal = objCompra.IdUsuario ' codigo de Vendedor
+                            objCompra.IdAlmacen = objCompra.IdAlmacen
+                            _CompraDetalle.Insert(obj)
+                        Next
+                        scope.Complete()
+                    End Using
 
                     Dim response = Request.CreateResponse(Of String)(HttpStatusCode.Created, id)
                     ' Location is built from the DefaultApi route, which must exist and accept an
@@ -69,9 +70,10 @@ Public Class CompraController
                 Throw New HttpResponseException(badResponse)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
-            ' This also catches the BadRequest exceptions thrown above, so the client sees 404
-            ' with the exception message.
+            ' Any other error: 404 with the exception message.
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {
     .Content = JsonContent.instance(ex.Message),
     .ReasonPhrase = "Not Found"

@@ -78,6 +78,8 @@ Public Class DosificacionController
             }
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             ' Create a new HttpResponseMessage object with the error detail.
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {

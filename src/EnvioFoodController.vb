@@ -20,8 +20,9 @@ Public Class EnvioFoodController
                 Try
                     dto.Estado = 2
                     dao.Save(dto)
+                    id = dto.IdEnvio
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
                 Dim response As HttpResponseMessage = Request.CreateResponse(Of String)(HttpStatusCode.Created, id)
@@ -33,6 +34,8 @@ Public Class EnvioFoodController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
         End Try

@@ -20,19 +20,22 @@ Public Class InventarioMobilController
                 Dim intid As Long = 0
                 OrderToSave.Estado = 1
                 Try
-                    Call dal.Save(OrderToSave)
-                    intid = dal.FindMaxId()
+                    Using scope As New Transactions.TransactionScope()
+                        Call dal.Save(OrderToSave)
+                        intid = OrderToSave.IdInventario
 
-                    For Each itemdetail As Entities.DetInventarioMobil In OrderToSave.lstDetailInventarioMobil
-                        itemdetail.IdRegistro = intid
-                        itemdetail.StatusType = Entities.Enumerator.StatusType.InProcess
-                        itemdetail.Pos1 = 1
-                        itemdetail.Pos2 = 1
-                        itemdetail.Pos3 = 1
-                        itemdetail.Pos4 = 1
-                        itemdetail.Pos5 = 1
-                        objDetail.Save(itemdetail)
-                    Next
+                        For Each itemdetail As Entities.DetInventarioMobil In OrderToSave.lstDetailInventarioMobil
+                            itemdetail.IdRegistro = intid
+                            itemdetail.StatusType = Entities.Enumerator.StatusType.InProcess
+                            itemdetail.Pos1 = 1
+                            itemdetail.Pos2 = 1
+                            itemdetail.Pos3 = 1
+                            itemdetail.Pos4 = 1
+                            itemdetail.Pos5 = 1
+                            objDetail.Save(itemdetail)
+                        Next
+                        scope.Complete()
+                    End Using
                     Dim response As HttpResponseMessage = Request.CreateResponse(Of String)(HttpStatusCode.Created,
                                       CStr(intid))
                     response.Headers.Location = New Uri(Url.Link("DefaultApi", New With {.id = intid}))
@@ -52,6 +55,8 @@ Public Class InventarioMobilController
                 Throw New HttpResponseException(response)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             ' Create a new HttpResponseMessage object with the error detail.
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {

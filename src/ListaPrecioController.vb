@@ -45,7 +45,7 @@ Public Class ListaPrecioController
 
         Dim log As LogFile = New LogFile(ConfigurationManager.AppSettings("FileLogsPath"))
         Dim start As DateTime = Now
-        Dim id As String = ""
+        Dim id As String = CStr(idLista)
         Try
             Dim objProduct As New DAL.DALProduct
             Dim objEntity As New Entities.Product

@@ -58,7 +58,7 @@ Public Class ListaPrecioProductoController
         Dim login As String = RequestContext.Principal.Identity.Name
         Dim log As LogFile = New LogFile(ConfigurationManager.AppSettings("FileLogsPath"))
         Dim TimeInitRequest As Date = Now
-        Dim Id As String = ""
+        Dim Id As String = CStr(intLista)
         Try
             Dim daoproduct As New DAL.DALProduct
             Dim mproduct As New Entities.Product

@@ -38,9 +38,10 @@ Public Class LogProcesoController
                 Throw New HttpResponseException(badResponse)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
-            ' The BadRequest exceptions thrown above are also caught by this handler, so the
-            ' client receives 404 with the exception message instead of 400.
+            ' Any other error: 404 with the exception message.
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {
     .Content = JsonContent.instance(ex.Message),
     .ReasonPhrase = "Not Found"

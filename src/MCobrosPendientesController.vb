@@ -51,6 +51,8 @@ Public Class MCobrosPendientesController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
         End Try

@@ -26,7 +26,9 @@ Public Class OrderMobileController
                 If order.tipoPago = "" Then
                     order.tipoPago = "CRE"
                 End If
-                order.IdUsuario = "DEMO"
+                If order.IdUsuario = "" Then
+                    order.IdUsuario = "DEMO"
+                End If
                 Dim total As Decimal = 0
                 For Each detail As Entities.DetOrderMobile In order.collectionDetailOrder
                     Dim subtotal As Decimal = detail.Cantidad * detail.Precio
@@ -37,18 +39,22 @@ Public Class OrderMobileController
                 order.StatusType = Entities.Enumerator.StatusType.Active
                 Dim nroPed As Long = 0
                 Try
-                    bd.Save(order)
-                    Log.Debug("GUARDO ITEM")
-                    nroPed = bd.FindMaxId
+                    Using scope As New Transactions.TransactionScope()
+                        bd.Save(order)
+                        Log.Debug("GUARDO ITEM")
+                        nroPed = order.IdPedido
 
-                    For Each dti As Entities.DetOrderMobile In order.collectionDetailOrder
-                        dti.IdPedido = nroPed
-                        dti.StatusType = Entities.Enumerator.StatusType.Active
-                        detalle.Save(dti)
-                    Next
+                        For Each dti As Entities.DetOrderMobile In order.collectionDetailOrder
+                            dti.IdPedido = nroPed
+                            dti.StatusType = Entities.Enumerator.StatusType.Active
+                            detalle.Save(dti)
+                        Next
+                        scope.Complete()
+                    End Using
 
                 Catch ex As Exception
                     Log.Error(ex.ToString)
+                    Throw
                 End Try
                 Dim response = Request.CreateResponse(Of String)(HttpStatusCode.Created, nroPed)
                 ' Set the Location response header to the newly created item.
@@ -63,6 +69,8 @@ Public Class OrderMobileController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(
             New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})

@@ -152,12 +152,15 @@ Public Class PedidoFoodController
             newOrder.StatusType = Entities.Enumerator.StatusType.AC
             Dim index As Long = 0
             Try
-                objFood.InsertPedidoFood(newOrder)
-                For Each item In newOrder.CollectionDetailOrder
-                    item.IdPedido = newOrder.IdPedido
-                    item.StatusType = Entities.Enumerator.StatusType.AC
-                    objFood.InsertDetPedidoFood(item)
-                Next
+                Using scope As New Transactions.TransactionScope()
+                    objFood.InsertPedidoFood(newOrder)
+                    For Each item In newOrder.CollectionDetailOrder
+                        item.IdPedido = newOrder.IdPedido
+                        item.StatusType = Entities.Enumerator.StatusType.AC
+                        objFood.InsertDetPedidoFood(item)
+                    Next
+                    scope.Complete()
+                End Using
                 index = newOrder.IdPedido
 
                 Dim response = Request.CreateResponse(HttpStatusCode.Created, CStr(index))
@@ -171,6 +174,8 @@ Public Class PedidoFoodController
                 Throw New HttpResponseException(resp)
             End Try
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {
                 .Content = JsonContent.instance(ex.Message),
@@ -200,11 +205,14 @@ Public Class PedidoFoodController
 
             Try
                 If objOrderActual.Estado = 1 Then
-                    For Each item In newOrder.CollectionDetailOrder
-                        item.IdPedido = detPed.IdPedido
+                    Using scope As New Transactions.TransactionScope()
+                        For Each item In newOrder.CollectionDetailOrder
+                            item.IdPedido = id
 
-                        objFood.InsertDetPedidoFood(item)
-                    Next
+                            objFood.InsertDetPedidoFood(item)
+                        Next
+                        scope.Complete()
+                    End Using
                     Dim response = Request.CreateResponse(HttpStatusCode.Accepted, CStr(newOrder.IdPedido))
                     response.Headers.Location = New Uri(Url.Link("DefaultApi", New With {.id = newOrder.IdPedido}))
                     Return response
@@ -221,6 +229,8 @@ Public Class PedidoFoodController
                 Throw New HttpResponseException(resp)
             End Try
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {
                 .Content = JsonContent.instance(ex.Message),

@@ -83,7 +83,7 @@ Public Class PedidoMovilController
         Try
             Dim par = New DALParametroMobil().searchByImei(id)
 
-            Dim visita = New DALVisitaMovil().GetVisitaMovil(par.IdCodigo)
+            Dim visita = If(par Is Nothing, Nothing, New DALVisitaMovil().GetVisitaMovil(par.IdCodigo))
             Dim strFiltro As String = ""
             If visita IsNot Nothing Then
                 If visita.IdGrupo IsNot Nothing AndAlso visita.IdGrupo.Length > 0 Then
@@ -222,31 +222,34 @@ Public Class PedidoMovilController
 
                 Try
 
-                    dao.SaveProcedure(objPedido, parametro)
+                    Using scope As New Transactions.TransactionScope()
+                        dao.SaveProcedure(objPedido, parametro)
 
-                    numPedido = objPedido.IdPedido
+                        numPedido = objPedido.IdPedido
 
-                    For Each det As DetPedidoMovil In objPedido.collectionDetPedidosMobil
-                        det.IdPedido = numPedido
-                        det.StatusType = 1
+                        For Each det As DetPedidoMovil In objPedido.collectionDetPedidosMobil
+                            det.IdPedido = numPedido
+                            det.StatusType = 1
 
-                        If objparam.Tipo = "AVICOLA" Then
-                            daoDet.SaveProcedureAvicola(det)
-                        Else
-                            daoDet.SaveProcedure(det)
+                            If objparam.Tipo = "AVICOLA" Then
+                                daoDet.SaveProcedureAvicola(det)
+                            Else
+                                daoDet.SaveProcedure(det)
+
+                            End If
+
+                        Next
+                        If (objPedido.resumePagos IsNot Nothing) Then
+                            If objPedido.resumePagos.IdVenta > 0 Then
+                                objPedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & numPedido.ToString
+                                objPedido.resumePagos.IdVenta = numPedido
+                                objPedido.resumePagos.Numero = 1
+                                dao_PagoCliente.InsertPagoCliente(objPedido.resumePagos)
+                            End If
 
                         End If
-
-                    Next
-                    If (objPedido.resumePagos IsNot Nothing) Then
-                        If objPedido.resumePagos.IdVenta > 0 Then
-                            objPedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & numPedido.ToString
-                            objPedido.resumePagos.IdVenta = numPedido
-                            objPedido.resumePagos.Numero = 1
-                            dao_PagoCliente.InsertPagoCliente(objPedido.resumePagos)
-                        End If
-
-                    End If
+                        scope.Complete()
+                    End Using
                     Dim response = Request.CreateResponse(Of String)(Net.HttpStatusCode.Created, numPedido.ToString())
 
                     Dim link = Url.Link("DefaultApi", New With {.id = numPedido})
@@ -269,6 +272,8 @@ Public Class PedidoMovilController
                 Throw New HttpResponseException(resp_temp1)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New System.Net.Http.HttpResponseMessage(Net.HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
 
@@ -287,26 +292,29 @@ Public Class PedidoMovilController
                 pedido.StatusType = Enumerator.StatusType.UPDATED
                 Try
 
-                    If pedidoAntiguo.estado = Enumerator.StateType.NUEVO Then
-                        dao.Save(pedido)
-                        daoDet.DeleteDetailByIdPedido(pedido.IdPedido)
-                        For Each det As DetPedidoMovil In pedido.collectionDetPedidosMobil
-                            det.IdPedido = pedido.IdPedido
-                            det.StatusType = 1
+                    Using scope As New Transactions.TransactionScope()
+                        If pedidoAntiguo.estado = Enumerator.StateType.NUEVO Then
+                            dao.Save(pedido)
+                            daoDet.DeleteDetailByIdPedido(pedido.IdPedido)
+                            For Each det As DetPedidoMovil In pedido.collectionDetPedidosMobil
+                                det.IdPedido = pedido.IdPedido
+                                det.StatusType = 1
 
-                            daoDet.SaveProcedure(det)
-                        Next
-                        Dim daoPago = New DALPagoCliente
-                        If (pedido.resumePagos IsNot Nothing AndAlso pedido.resumePagos.Monto > 0 AndAlso pedido.Anticipo <> pedidoAntiguo.Anticipo) Then
-                            pedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & pedido.IdPedido.ToString
-                            pedido.resumePagos.IdVenta = pedido.IdPedido
-                            pedido.resumePagos.Numero = 1
-                            daoPago.InsertPagoCliente(pedido.resumePagos)
+                                daoDet.SaveProcedure(det)
+                            Next
+                            Dim daoPago = New DALPagoCliente
+                            If (pedido.resumePagos IsNot Nothing AndAlso pedido.resumePagos.Monto > 0 AndAlso pedido.Anticipo <> pedidoAntiguo.Anticipo) Then
+                                pedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & pedido.IdPedido.ToString
+                                pedido.resumePagos.IdVenta = pedido.IdPedido
+                                pedido.resumePagos.Numero = 1
+                                daoPago.InsertPagoCliente(pedido.resumePagos)
+                            End If
+
+
+
                         End If
-
-
-
-                    End If
+                        scope.Complete()
+                    End Using
 
                     Dim response = Request.CreateResponse(Of String)(Net.HttpStatusCode.Accepted, pedido.IdPedido.ToString())
                     Return response
@@ -327,6 +335,8 @@ Public Class PedidoMovilController
                 Throw New HttpResponseException(resp_temp1)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New System.Net.Http.HttpResponseMessage(Net.HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
 
@@ -369,6 +379,8 @@ Public Class PedidoMovilController
                 Throw New HttpResponseException(resp_temp1)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New System.Net.Http.HttpResponseMessage(Net.HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
 
@@ -379,6 +391,7 @@ Public Class PedidoMovilController
         Try
             If ModelState.IsValid Then
                 Dim dao = New DALPedidoMovil
+                Dim pedidoAntiguo = dao.getByIdPedido(detPed.IdPedido)
 
                 Dim pedido = detPed
                 pedido.StatusType = Enumerator.StatusType.UPDATED
@@ -387,12 +400,16 @@ Public Class PedidoMovilController
                 Try
 
 
-                    dao.Save(pedido)
+                    Using scope As New Transactions.TransactionScope()
+                        dao.Save(pedido)
 
-                    If (pedido.resumePagos IsNot Nothing AndAlso pedido.resumePagos.Monto > 0) Then
-                        pedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & pedido.IdPedidoServer.ToString
-                        daoPago.InsertPagoCliente(pedido.resumePagos)
-                    End If
+                        If (pedido.resumePagos IsNot Nothing AndAlso pedido.resumePagos.Monto > 0 AndAlso (pedidoAntiguo Is Nothing OrElse pedido.Anticipo <> pedidoAntiguo.Anticipo)) Then
+                            pedido.resumePagos.Descripcion = "ANTICIPO MOVIL NRO PEDIDO:" & pedido.IdPedidoServer.ToString
+                            pedido.resumePagos.IdVenta = pedido.IdPedido
+                            daoPago.InsertPagoCliente(pedido.resumePagos)
+                        End If
+                        scope.Complete()
+                    End Using
 
 
                     Dim response = Request.CreateResponse(Of String)(Net.HttpStatusCode.Accepted, pedido.IdPedidoServer.ToString())
@@ -414,6 +431,8 @@ Public Class PedidoMovilController
                 Throw New HttpResponseException(resp_temp1)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New System.Net.Http.HttpResponseMessage(Net.HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
 
@@ -464,6 +483,8 @@ Public Class PedidoMovilController
                 Throw New HttpResponseException(resp_temp1)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New System.Net.Http.HttpResponseMessage(Net.HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
 

@@ -84,7 +84,7 @@ Public Class PrintController
                     New With {.id = 1}))
                     Return response
                 Catch ex As Exception
-
+                    Throw
                 End Try
             Else
                 Dim response = New HttpResponseMessage(HttpStatusCode.BadRequest)
@@ -92,6 +92,8 @@ Public Class PrintController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(
             New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
@@ -167,7 +169,7 @@ Public Class PrintController
                     New With {.controller = "print", .id = 1}))
                     Return response
                 Catch ex As Exception
-
+                    Throw
                 End Try
             Else
                 Dim response = New HttpResponseMessage(HttpStatusCode.BadRequest)
@@ -175,6 +177,8 @@ Public Class PrintController
                 response.ReasonPhrase = "Not Valid"
                 Throw New HttpResponseException(response)
             End If
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(
             New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})

@@ -27,14 +27,17 @@ Public Class ProformasController
                     Dim objParam = objDalParam.searchByIdVendedor(OrderToSave.IdVendedor)
                     OrderToSave.IdAlmacen = objParam.IdAlmacenP
 
-                    Call dal.Save(OrderToSave)
-                    intid = dal.FindMaxId()
+                    Using scope As New Transactions.TransactionScope()
+                        Call dal.Save(OrderToSave)
+                        intid = OrderToSave.IdProforma
 
-                    For Each itemdetail As Entities.DetProformas In OrderToSave.collectionDetProforma
-                        itemdetail.IdProforma = intid
-                        itemdetail.StatusType = Entities.Enumerator.StatusType.InProcess
-                        objDetail.Save(itemdetail)
-                    Next
+                        For Each itemdetail As Entities.DetProformas In OrderToSave.collectionDetProforma
+                            itemdetail.IdProforma = intid
+                            itemdetail.StatusType = Entities.Enumerator.StatusType.InProcess
+                            objDetail.Save(itemdetail)
+                        Next
+                        scope.Complete()
+                    End Using
                     Dim response As HttpResponseMessage = Request.CreateResponse(Of String)(HttpStatusCode.Created,
                                       CStr(intid))
                     response.Headers.Location = New Uri(Url.Link("DefaultApi", New With {.id = intid}))
@@ -54,6 +57,8 @@ Public Class ProformasController
                 Throw New HttpResponseException(response)
             End If
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             ' Create a new HttpResponseMessage object with the error detail.
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {

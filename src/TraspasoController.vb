@@ -58,12 +58,15 @@ Public Class TraspasoController
                     'Agrega Referencia del pedido
                     obj.Descripcion = "Traspaso desde Movil"
 
-                    cDal.InsertTraspasoEditorial(obj, company)
-                    iIdTraspaso = obj.IdTraspaso
+                    Using scope As New Transactions.TransactionScope()
+                        cDal.InsertTraspasoEditorial(obj, company)
+                        iIdTraspaso = obj.IdTraspaso
 
-                    For Each objDet As DetailTraspaso In obj.collectionDetTraspaso
-                        cDalDetT.InsertDetTraspasoEditorial(obj, objDet, company)
-                    Next
+                        For Each objDet As DetailTraspaso In obj.collectionDetTraspaso
+                            cDalDetT.InsertDetTraspasoEditorial(obj, objDet, company)
+                        Next
+                        scope.Complete()
+                    End Using
 
                     'Return Response with Status Code
                     Dim response As HttpResponseMessage = Request.CreateResponse(Of String)(HttpStatusCode.Created, iIdTraspaso)
@@ -87,6 +90,8 @@ Public Class TraspasoController
             End If
 
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
         End Try
@@ -122,6 +127,8 @@ Public Class TraspasoController
             End If
 
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {.Content = JsonContent.instance(ex.Message), .ReasonPhrase = "Not Found"})
         End Try

@@ -29,7 +29,7 @@ Public Class UserPathController
             Dim index As Long = 0
             Try
                 objFood.Save(newOrder)
-                index = objFood.FindMaxId
+                index = newOrder.IdRegistro
                 Dim response = Request.CreateResponse(HttpStatusCode.Created, CStr(index))
                 response.Headers.Location = New Uri(Url.Link("DefaultApi", New With {.id = index}))
                 Return response
@@ -41,6 +41,8 @@ Public Class UserPathController
                 Throw New HttpResponseException(resp)
             End Try
 
+        Catch ex As HttpResponseException
+            Throw
         Catch ex As Exception
             Throw New HttpResponseException(New HttpResponseMessage(HttpStatusCode.NotFound) With {
                 .Content = JsonContent.instance(ex.Message),

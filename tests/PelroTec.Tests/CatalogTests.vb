@@ -46,14 +46,15 @@ Public Class CatalogTests
     End Sub
 
     <Fact>
-    Public Sub PriceListLookUpsAnswerTheProductWithAnEmptyId()
+    Public Sub PriceListLookUpsAnswerTheProductOfTheNumberGiven()
         Dim routes = {"api/listaprecio?idLista=1", "api/listapreciocliente?intLista=1", "api/listaprecioproducto?intLista=1"}
+        db.Insert("tblproduct", New Entities.Product With {.IdProducto = "", .Descripcion = "sin codigo"})
         For Each route In routes
             Assert.Equal("Producto No Encontrado.!", CStr(Answer(HttpStatusCode.NotFound, "GET", route)))
         Next
-        db.Insert("tblproduct", New Entities.Product With {.IdProducto = "", .Descripcion = "sin codigo"})
+        db.Insert("tblproduct", New Entities.Product With {.IdProducto = "1", .Descripcion = "uno"})
         For Each route In routes
-            Assert.Equal("sin codigo", CStr(GetOk(route)("Descripcion")))
+            Assert.Equal("uno", CStr(GetOk(route)("Descripcion")))
         Next
     End Sub
 End Class

@@ -46,16 +46,17 @@ Public Class CollectionsTests
         db.Execute("insert into tblquasadexcobros (idCobrador, idGestion, montoSaldo) values ('C1',2024,70)")
         GetOk("api/quasadexcobros/C1")
         Dim id = Movements()(0).idRegistro
-        For Each cobro In {New CobrosPendientes With {.idRegistro = id, .idCobrador = "C1", .IdCliente = "1", .monto = 30.5D},
-                           New CobrosPendientes With {.idRegistro = id, .idCobrador = "C1", .monto = 10},
-                           New CobrosPendientes With {.idRegistro = id + 1, .idCobrador = "C1", .monto = 1000}}
-            Answer(HttpStatusCode.Created, "POST", "api/cobrospendientes", cobro)
-        Next
+        Dim cobros = {New CobrosPendientes With {.idRegistro = id, .idCobrador = "C1", .IdCliente = "1", .monto = 30.5D},
+                      New CobrosPendientes With {.idRegistro = id, .idCobrador = "C1", .monto = 10},
+                      New CobrosPendientes With {.idRegistro = id + 1, .idCobrador = "C1", .monto = 1000}}
+        Assert.Equal({"1", "2", "3"}, cobros.Select(Function(cobro) CStr(Answer(HttpStatusCode.Created, "POST", "api/cobrospendientes", cobro))))
+        Assert.Equal("Modelo no valido", CStr(Answer(HttpStatusCode.BadRequest, "POST", "api/cobrospendientes", New With {.monto = "x"})))
         Dim stored = db.Find(Of CobrosPendientes)("select * from tblcobrospendientes where IdCliente='1'")
         Assert.Equal(30.5D, stored.monto)
         Assert.Equal(id, stored.idRegistro)
 
         Assert.Equal(id, CLng(Answer(HttpStatusCode.Created, "POST", "api/mcobrospendientes", New Cobrador With {.idCobrador = "C1"})))
+        Assert.Equal("Modelo no valido", CStr(Answer(HttpStatusCode.BadRequest, "POST", "api/mcobrospendientes", New With {.idGestion = "x"})))
         Dim day = Assert.Single(Movements())
         Assert.Equal(2, day.estado)
         Assert.Equal(40.5D, day.cobrado)

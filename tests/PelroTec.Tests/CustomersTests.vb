@@ -53,6 +53,7 @@ Public Class CustomersTests
             Assert.Equal("CLIENTE", Stored(table, "7").IdTipoCliente)
         Next
         Assert.Equal(3, Stored("tblclientesdistribucion", "7").IdZona)
+        Assert.Equal("Modelo no valido", CStr(Answer(HttpStatusCode.BadRequest, "POST", "api/clientes", New With {.IdCliente = "8", .IdZona = "x"})))
     End Sub
 
     <Fact>

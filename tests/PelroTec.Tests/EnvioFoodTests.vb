@@ -9,6 +9,7 @@ Public Class EnvioFoodTests
         db.Insert("tblpedidofood", New Entities.PedidoFood With {.Estado = 1}, "IdPedido")
         Answer(HttpStatusCode.Created, "POST", "api/enviofood", New With {.IdPedido = 1, .IdUsuario = "u1"})
         Answer(HttpStatusCode.Created, "POST", "api/enviofood", New With {.IdPedido = 1, .IdUsuario = "u2"})
+        Assert.Equal(HttpStatusCode.NotFound, Send("POST", "api/enviofood", New With {.IdPedido = 1, .IdUsuario = "u" & ChrW(0)}).StatusCode)
 
         Assert.Equal(1L, CLng(GetOk("api/enviofood/u1").Single()("IdPedido")))
         Assert.Equal(40, db.Scalar("select Estado from tblenviofood where IdUsuario = 'u1'"))

@@ -12,6 +12,7 @@ Public Class PedidoFoodTests
         Dim lines = {New With {.IdProducto = pizza.IdProducto, .Cantidad = 2}, New With {.IdProducto = pizza.IdProducto, .Cantidad = 3}}
         Dim body = New With {.IdUsuario = "u1", .Descripcion = "mesa 4", .Estado = 1, .CollectionDetailOrder = lines}
         Assert.Equal("2", CStr(Answer(HttpStatusCode.Created, "POST", "api/pedidofood", body)))
+        Answer(HttpStatusCode.BadRequest, "POST", "api/pedidofood", New With {.IdUsuario = "u3", .CollectionDetailOrder = {lines(0), Nothing}})
 
         Assert.Equal(2, GetOk("api/pedidofood").Count)
         Dim order = GetOk("api/pedidofood/2").Single()

@@ -31,6 +31,7 @@ Public Class PedidoMovilTests
         db.Execute("update tblparametrosgeneralesmovil set Tipo='AVICOLA'")
         Assert.Equal("2", Answer(HttpStatusCode.Created, "POST", "api/pedidomovil", New With {.IdCliente = "C2", .IdVendedor = "V2",
             .collectionDetPedidosMobil = lines, .resumePagos = New With {.IdVenta = 0, .Monto = 5}}).ToString())
+        Answer(HttpStatusCode.BadRequest, "POST", "api/pedidomovil", New With {.IdCliente = "C3", .IdVendedor = "V1", .collectionDetPedidosMobil = {lines(0), Nothing}, .resumePagos = New With {.IdVenta = 1, .Monto = 5}})
         Assert.Equal("1 T1 3 2 T2 4", String.Join(" ", db.List(Of PedidoMovil)("select * from tblpedidomovil order by IdPedido").Select(Function(p) p.IdPedido & " " & p.IdTransportista & " " & p.IdAlmacen)))
         Assert.Equal({20D, 6, 35, 0}, db.List(Of DetPedidoMovil)("select * from tbldetpedidomovil order by IdPedido, IdDetalle").Select(Function(d) d.SubTotal))
         Dim pago = db.All(Of PagoCliente)().Single()
@@ -63,6 +64,7 @@ Public Class PedidoMovilTests
         Dim list = GetOk("api/pedidomovil/listsaldos/IMEI1")
         Assert.Equal("C1", CStr(list.Single()("IdCliente")))
         Assert.Equal(4D, CDec(list(0)("collectionPagos").Single()("Monto")))
+        Assert.Empty(GetOk("api/pedidomovil/listsaldos/NONE"))
     End Sub
 
     <Fact>
@@ -92,7 +94,9 @@ Public Class PedidoMovilTests
     Public Sub StoresTheHeaderAdvanceAndInvoice()
         Order("C1", 1, 10) : Order("C1", 1, 10) : Order("C1", 1, 10)
         Assert.Equal("1", Answer(HttpStatusCode.Accepted, "PUT", "api/pedidomovil/actualizar/1", Body(1, 11)).ToString())
-        Assert.Equal("2", Answer(HttpStatusCode.Accepted, "PUT", "api/pedidomovil/2", Body(2, 12)).ToString())
+        For Each time In {1, 2}
+            Assert.Equal("2", Answer(HttpStatusCode.Accepted, "PUT", "api/pedidomovil/2", Body(2, 12)).ToString())
+        Next
         Assert.Equal("3", Answer(HttpStatusCode.Created, "POST", "api/pedidomovil/factura/IMEI1", Body(3, 13)).ToString())
         Assert.Equal({11D, 12, 13}, db.List(Of PedidoMovil)("select * from tblpedidomovil order by IdPedido").Select(Function(p) p.Total))
         Dim f = db.Find(Of PedidoMovil)("select * from tblpedidomovil where IdPedido=3")

@@ -32,6 +32,9 @@ Public Class PrintTests
         Assert.Equal({"barra.txt", "cocina.txt"}, t.Keys.OrderBy(Function(k) k))
         Assert.Equal({"COMANDA", "PEDIDO No:7", "USUARIO: V1", "Descripcion: mesa 4", "2      Pizza", "sin cebolla"}, t("cocina.txt").Where(Function(l) l <> "" AndAlso Not l.StartsWith("*") AndAlso Not l.StartsWith("-") AndAlso Not l.StartsWith("Fecha") AndAlso Not l.StartsWith("Elaborado")))
         Assert.Contains("3      Cerveza", t("barra.txt"))
+        Assert.Equal("Modelo no valido", CStr(Answer(HttpStatusCode.BadRequest, "POST", "api/print", New With {.IdPedido = "x"})))
+        db.Execute("update tblproductlocal set Impresora='sin/papel'")
+        Assert.Equal(HttpStatusCode.NotFound, Send("POST", "api/print", Order()).StatusCode)
     End Sub
 
     <Fact>
@@ -46,5 +49,8 @@ Public Class PrintTests
         Assert.Contains(t("default.txt"), Function(l) l.StartsWith("1      Postre") AndAlso l.EndsWith(" 10"))
         Assert.Contains(t("cocina.txt"), Function(l) l.StartsWith("2      Pizza") AndAlso l.EndsWith(" 100"))
         Assert.DoesNotContain(t("cocina.txt"), Function(l) l.Contains("Postre") OrElse l.Contains("Cerveza"))
+        Assert.Equal("Modelo no valido", CStr(Answer(HttpStatusCode.BadRequest, "POST", "api/print/detalle/", New With {.IdPedido = "x"})))
+        db.Execute("update tblproductlocal set Impresora='sin/papel'")
+        Assert.Equal(HttpStatusCode.NotFound, Send("POST", "api/print/detalle/", Order()).StatusCode)
     End Sub
 End Class

@@ -6,16 +6,19 @@ Public Class RecordTests
 
     <Fact>
     Public Sub StoresPositionsAndAnswersTheNewId()
+        db.Execute("insert into tbluserpath (IdRegistro) values (9)")
         For i = 1 To 2
             Assert.Equal(CStr(i), CStr(Answer(HttpStatusCode.Created, "POST", "api/userpath", New Entities.UserPath With {.IdUsuario = "U" & i, .Latitud = -17.5})))
         Next
         Assert.Equal("U2", CStr(db.Scalar("select IdUsuario from tbluserpath where IdRegistro=2 and Latitud=-17.5")))
+        Answer(HttpStatusCode.BadRequest, "POST", "api/userpath", New With {.Latitud = "x"})
     End Sub
 
     <Fact>
     Public Sub StoresAProcessLog()
         Assert.Equal("1", CStr(Answer(HttpStatusCode.Created, "POST", "api/logproceso/insert/", New Entities.LogProceso With {.Imei = "A", .Proceso = "sync"})))
         Assert.Equal("sync", CStr(db.Scalar("select Proceso from tbllogproceso where Imei='A'")))
+        Answer(HttpStatusCode.BadRequest, "POST", "api/logproceso/insert/", New With {.Fecha = "x"})
     End Sub
 
     <Fact>
