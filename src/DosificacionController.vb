@@ -11,7 +11,7 @@ Public Class DosificacionController
     <HttpGet>
     Public Function GetValue(ByVal id As String) As HttpResponseMessage
         Dim response As HttpResponseMessage = Nothing
-        Dim name As String = TryCast(RequestContext.Principal.Identity.Name, String)
+        Dim name As String = RequestContext.Principal.Identity.Name
         Try
             Dim dalDosificacion = New DALDosificacion()
             Dim objDalParametroMobil = New DALParametroMobil()

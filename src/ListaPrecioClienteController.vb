@@ -35,7 +35,7 @@ Public Class ListaPrecioClienteController
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
         Dim day As DateTime = DateAndTime.Now
-        Dim id As [String] = CStr(intLista)
+        Dim id As String = CStr(intLista)
         Try
             Dim objDL As DALProduct = New DALProduct()
             Dim objProduct As Product = New Product()

@@ -14,7 +14,7 @@ Public Class PagoClienteController
     Public Function GetValues() As HttpResponseMessage
         Dim response As HttpResponseMessage = Nothing
 
-        Dim name As String = TryCast(RequestContext.Principal.Identity.Name, String)
+        Dim name As String = RequestContext.Principal.Identity.Name
         Dim objLogFile As New LogFile(ConfigurationManager.AppSettings("FileLogsPath"))
         Dim fechainit As Date = Now
         Try

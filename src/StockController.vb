@@ -62,7 +62,7 @@ Public Class StockController
                 End If
             End If
 
-            collection = collection.Where(Function(obj) obj.IdProducto IsNot Nothing).Select(Function(obj) obj).ToList()
+            collection = collection.Where(Function(obj) obj.IdProducto IsNot Nothing).ToList()
 
             If (Not collection Is Nothing) Then
                 response = Request.CreateResponse(Of List(Of Stock))(HttpStatusCode.OK, collection)

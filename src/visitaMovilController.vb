@@ -17,7 +17,7 @@ Public Class VisitaMovilController
             Dim _DALVisitaMovil As New DALVisitaMovil
             ' The device is found by IMEI first, and the visit is then fetched by that device's
             ' IdCodigo. A failure in either lookup ends in the 500 handler below.
-            Dim _visitaMovil As Entities.VisitaMovil = _DALVisitaMovil.GetVisitaMovil(CInt(oParametro.IdCodigo))
+            Dim _visitaMovil As Entities.VisitaMovil = _DALVisitaMovil.GetVisitaMovil(oParametro.IdCodigo)
             If Not _visitaMovil Is Nothing Then
                 response = Request.CreateResponse(Of Entities.VisitaMovil)(HttpStatusCode.OK, _visitaMovil)
             Else
