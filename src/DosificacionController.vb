@@ -52,7 +52,7 @@ Public Class DosificacionController
     Public Function PutActualizar(ByVal id As Long, ByVal objDosificacion As Entities.Dosificacion) As HttpResponseMessage
         Try
             If Me.ModelState.IsValid Then
-                Dim dal = New DalDosificacion()
+                Dim dal = New DALDosificacion()
 
                 Dim ObjetoSave As Entities.Dosificacion
                 ObjetoSave = objDosificacion

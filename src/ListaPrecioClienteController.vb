@@ -21,11 +21,11 @@ Public Class ListaPrecioClienteController
             End If
             Return response
         Catch ex As Exception
-            Dim reponse = New HttpResponseMessage(HttpStatusCode.InternalServerError) With {
+            Dim resp = New HttpResponseMessage(HttpStatusCode.InternalServerError) With {
                 .Content = JsonContent.instance(Utils.getMessage(ex)),
                 .ReasonPhrase = "Server Error"
             }
-            Throw New HttpResponseException(reponse)
+            Throw New HttpResponseException(resp)
         End Try
     End Function
 

@@ -257,19 +257,19 @@ Public Class PedidoMovilController
                     Return response
 
                 Catch ex As Exception
-                    Dim resp_temp As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                    resp_temp.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                    resp_temp.ReasonPhrase = ("Not Valid")
-                    Throw New HttpResponseException(resp_temp)
+                    Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                    resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                    resp.ReasonPhrase = ("Not Valid")
+                    Throw New HttpResponseException(resp)
                 End Try
 
 
             Else
-                Dim resp_temp1 As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                resp_temp1.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                resp_temp1.ReasonPhrase = ("Not Valid")
+                Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                resp.ReasonPhrase = ("Not Valid")
 
-                Throw New HttpResponseException(resp_temp1)
+                Throw New HttpResponseException(resp)
             End If
 
         Catch ex As HttpResponseException
@@ -320,19 +320,19 @@ Public Class PedidoMovilController
                     Return response
 
                 Catch ex As Exception
-                    Dim resp_temp As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                    resp_temp.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                    resp_temp.ReasonPhrase = ("Not Valid")
-                    Throw New HttpResponseException(resp_temp)
+                    Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                    resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                    resp.ReasonPhrase = ("Not Valid")
+                    Throw New HttpResponseException(resp)
                 End Try
 
 
             Else
-                Dim resp_temp1 As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                resp_temp1.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                resp_temp1.ReasonPhrase = ("Not Valid")
+                Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                resp.ReasonPhrase = ("Not Valid")
 
-                Throw New HttpResponseException(resp_temp1)
+                Throw New HttpResponseException(resp)
             End If
 
         Catch ex As HttpResponseException
@@ -364,19 +364,19 @@ Public Class PedidoMovilController
                     Return response
 
                 Catch ex As Exception
-                    Dim resp_temp As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                    resp_temp.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                    resp_temp.ReasonPhrase = ("Not Valid")
-                    Throw New HttpResponseException(resp_temp)
+                    Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                    resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                    resp.ReasonPhrase = ("Not Valid")
+                    Throw New HttpResponseException(resp)
                 End Try
 
 
             Else
-                Dim resp_temp1 As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                resp_temp1.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                resp_temp1.ReasonPhrase = ("Not Valid")
+                Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                resp.ReasonPhrase = ("Not Valid")
 
-                Throw New HttpResponseException(resp_temp1)
+                Throw New HttpResponseException(resp)
             End If
 
         Catch ex As HttpResponseException
@@ -416,19 +416,19 @@ Public Class PedidoMovilController
                     Return response
 
                 Catch ex As Exception
-                    Dim resp_temp As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                    resp_temp.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                    resp_temp.ReasonPhrase = ("Not Valid")
-                    Throw New HttpResponseException(resp_temp)
+                    Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                    resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                    resp.ReasonPhrase = ("Not Valid")
+                    Throw New HttpResponseException(resp)
                 End Try
 
 
             Else
-                Dim resp_temp1 As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                resp_temp1.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                resp_temp1.ReasonPhrase = ("Not Valid")
+                Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                resp.ReasonPhrase = ("Not Valid")
 
-                Throw New HttpResponseException(resp_temp1)
+                Throw New HttpResponseException(resp)
             End If
 
         Catch ex As HttpResponseException
@@ -468,19 +468,19 @@ Public Class PedidoMovilController
                     Return response
 
                 Catch ex As Exception
-                    Dim resp_temp As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                    resp_temp.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                    resp_temp.ReasonPhrase = ("Not Valid")
-                    Throw New HttpResponseException(resp_temp)
+                    Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                    resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                    resp.ReasonPhrase = ("Not Valid")
+                    Throw New HttpResponseException(resp)
                 End Try
 
 
             Else
-                Dim resp_temp1 As New HttpResponseMessage(HttpStatusCode.BadRequest)
-                resp_temp1.Content = JsonContent.instance(String.Format("Modelo no valido"))
-                resp_temp1.ReasonPhrase = ("Not Valid")
+                Dim resp As New HttpResponseMessage(HttpStatusCode.BadRequest)
+                resp.Content = JsonContent.instance(String.Format("Modelo no valido"))
+                resp.ReasonPhrase = ("Not Valid")
 
-                Throw New HttpResponseException(resp_temp1)
+                Throw New HttpResponseException(resp)
             End If
 
         Catch ex As HttpResponseException
