@@ -50,12 +50,10 @@ Public Class EnvioFoodController
             Dim daoEnvio As New DALEnvioFood
             Dim daoPedido As New DALPedidoFood
             Dim lista As New List(Of EnvioFood)
-            Dim lista2 As New List(Of EnvioFood)
             lista = daoEnvio.ListEnvioFood(id)
-            lista2 = lista
             If lista IsNot Nothing AndAlso lista.Count > 0 Then
                 response = Request.CreateResponse(HttpStatusCode.OK, lista)
-                For Each envio As EnvioFood In lista2
+                For Each envio As EnvioFood In lista
                     envio.enuStatusType = Enumerator.StatusType._actualizacion
                     envio.Estado = 40
                     daoEnvio.Save(envio)
