@@ -39,7 +39,7 @@ Public Class ClientesController
         Dim response As HttpResponseMessage = Nothing
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
-        Dim current As DateTime = DateAndTime.Now
+        Dim current As DateTime = Now
         Try
             Dim objDL As DALCLientesDistribucion = New DALCLientesDistribucion()
             Dim objclientes As List(Of ClientesDistribucion) = New List(Of ClientesDistribucion)()
@@ -75,7 +75,7 @@ Public Class ClientesController
 
         Dim response As HttpResponseMessage = Nothing
 
-        Dim current As DateTime = DateAndTime.Now
+        Dim current As DateTime = Now
         Try
             Dim objDL As DALCLientes = New DALCLientes()
             Dim objclientes As List(Of Clientes) = New List(Of Clientes)()
@@ -103,7 +103,7 @@ Public Class ClientesController
         Dim response As HttpResponseMessage = Nothing
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
-        Dim current As DateTime = DateAndTime.Now
+        Dim current As DateTime = Now
         Dim objVendedor As Entities.VendedorDistribucion = New DAL.DALVendedorDistribucion().SearchByImei(Imei)
         Try
             Dim objDL As DALCLientesDistribucion = New DALCLientesDistribucion()
@@ -141,7 +141,7 @@ Public Class ClientesController
         Dim response As HttpResponseMessage = Nothing
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
-        Dim current As DateTime = DateAndTime.Now
+        Dim current As DateTime = Now
         Try
             Dim objDL As DALCLientes = New DALCLientes()
             Dim objclientes As List(Of Clientes) = New List(Of Clientes)()
@@ -173,7 +173,7 @@ Public Class ClientesController
         Dim response As HttpResponseMessage = Nothing
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
-        Dim current As DateTime = DateAndTime.Now
+        Dim current As DateTime = Now
         Dim objVendedor As Entities.Vendedor = New DAL.DALVendedor().SearchByIdVendedor(IdVendedor)
         Try
             Dim objDL As DALCLientes = New DALCLientes()

@@ -34,7 +34,7 @@ Public Class ListaPrecioClienteController
         Dim response As HttpResponseMessage = Nothing
         Dim strUser As String = RequestContext.Principal.Identity.Name
         Dim objFile As LogFile = New LogFile(System.Configuration.ConfigurationManager.AppSettings("FileLogsPath"))
-        Dim day As DateTime = DateAndTime.Now
+        Dim day As DateTime = Now
         Dim id As String = CStr(intLista)
         Try
             Dim objDL As DALProduct = New DALProduct()
