@@ -18,8 +18,8 @@ Public Class CompraController
             If (ModelState.IsValid) Then
                 Dim _Compra As New DALCompra
                 Dim _CompraDetalle As New DALDetCompra
-                ' Every new purchase starts with StatusType 1, whatever value the client sent.
-                objCompra.StatusType = 1
+                ' Every new purchase starts Active, whatever value the client sent.
+                objCompra.StatusType = Enumerator.StatusType.Active
 
                 Dim id As Long = 0
                 Try

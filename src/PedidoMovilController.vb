@@ -229,7 +229,7 @@ Public Class PedidoMovilController
 
                         For Each det As DetPedidoMovil In objPedido.collectionDetPedidosMobil
                             det.IdPedido = numPedido
-                            det.StatusType = 1
+                            det.StatusType = Enumerator.StatusType.Active
 
                             If objparam.Tipo = "AVICOLA" Then
                                 daoDet.SaveProcedureAvicola(det)
@@ -298,7 +298,7 @@ Public Class PedidoMovilController
                             daoDet.DeleteDetailByIdPedido(pedido.IdPedido)
                             For Each det As DetPedidoMovil In pedido.collectionDetPedidosMobil
                                 det.IdPedido = pedido.IdPedido
-                                det.StatusType = 1
+                                det.StatusType = Enumerator.StatusType.Active
 
                                 daoDet.SaveProcedure(det)
                             Next
